@@ -11,7 +11,7 @@ Module Module1
   End Structure
 
   '手書き文字認識ライブラリのエクスポート部の定義
-  Declare Function HandWrite_Library_Open Lib "HandWrite.dll" (ByRef nPath As String) As Integer    '文字認識ライブラリのオープン
+  Declare Function HandWrite_Library_Open Lib "HandWrite.dll" (ByVal nPath As String) As Integer    '文字認識ライブラリのオープン
   Declare Function HandWrite_Pattern_Recognition1 Lib "HandWrite.dll" (ByVal TOT As Integer, ByVal LPT1() As COORDINATE) As Integer   '文字認識の実行
   Declare Function HandWrite_Pattern_Recognition2 Lib "HandWrite.dll" (ByVal NUM As Integer, ByRef KCD As Integer, ByRef PROB As Double) As Integer   '認識結果の読み出し
   Declare Function HandWrite_Pattern_Entry Lib "HandWrite.dll" (ByVal TOT As Integer, ByVal LPT1() As COORDINATE, ByRef kanji As String) As Integer  '文字の辞書登録

@@ -3,7 +3,7 @@ Public Class Form1
 #Region "DLLインターフェース"
 
     Public Declare Function HandWrite_Library_Open Lib "HandWrite.dll" ( _
-            ByRef nPath As String) As Integer
+            ByVal nPath As String) As Integer
 
     Public Declare Function HandWrite_Pattern_Recognition1 Lib "HandWrite.dll" ( _
             ByVal pnt As Integer, _
