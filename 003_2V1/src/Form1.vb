@@ -63,7 +63,7 @@ Public Class Form1
         hPath = CurDir() & "\"
         rcode = HandWrite_Library_Open(hPath)
         ' A negative code means the library did not open.
-        If rcode < 0 Then Application.Exit()
+        If rcode < 0 Then Application.Exit() : Exit Sub
 
         ' A code of 1 means a normal open. Any other code is shown as the number of days
         ' remaining.
