@@ -72,15 +72,15 @@ Public Class Form1Tests
                                   End Function, 10000)
     End Function
 
-    ' Whether candidate row of the result box shows ch, drawn as the form draws it with its font.
-    Shared Function Candidate(shot As Bitmap, row As Integer, ch As String, brush As Brush) As Boolean
+    ' Whether the first candidate in the result box is ch, drawn in red as the form draws it with its font.
+    Shared Function FirstCandidate(shot As Bitmap, ch As String) As Boolean
         Dim expected As New Bitmap(ResultBox.Width, ResultBox.Height)
         Using g = Graphics.FromImage(expected)
             g.Clear(SystemColors.GradientActiveCaption)
-            g.DrawString(ch, New Font("MS UI Gothic", 12), brush, 22, 8 + 19 * row)
+            g.DrawString(ch, New Font("MS UI Gothic", 12), Brushes.Red, 22, 8)
         End Using
         Dim ink = 0, wrong = 0
-        For y = 8 + 19 * row To 26 + 19 * row
+        For y = 8 To 26
             For x = 0 To 75
                 Dim e = expected.GetPixel(x, y), s = shot.GetPixel(ResultBox.X + x, ResultBox.Y + y)
                 If Distance(e, SystemColors.GradientActiveCaption) > 100 Then ink += 1
@@ -108,7 +108,7 @@ Public Class Form1Tests
     Public Sub ShowsTheSampleRecognisedAsChoFirstInRed()
         Dim p = Open()
         Try
-            Assert.True(Shows(Function(s) Candidate(s, 0, "丁", Brushes.Red) AndAlso Not Plain(s, New Rectangle(ResultBox.X, ResultBox.Y + 27, 75, 19), SystemColors.GradientActiveCaption)))
+            Assert.True(Shows(Function(s) FirstCandidate(s, "丁") AndAlso Not Plain(s, New Rectangle(ResultBox.X, ResultBox.Y + 27, 75, 19), SystemColors.GradientActiveCaption)))
         Finally
             Close(p)
         End Try
@@ -122,15 +122,15 @@ Public Class Form1Tests
             Stroke(90, 45, 90, 80, 90, 120, 90, 170)
             Click(70, 210)
             Answer()
-            Assert.True(Shows(Function(s) Candidate(s, 0, "十", Brushes.Red)))
+            Assert.True(Shows(Function(s) FirstCandidate(s, "十")))
             Stroke(90, 40, 60, 100, 35, 170)
             Stroke(75, 100, 110, 140, 150, 175)
             Click(90, 100, 3)
-            Assert.True(Shows(Function(s) Candidate(s, 0, "人", Brushes.Red)))
+            Assert.True(Shows(Function(s) FirstCandidate(s, "人")))
             Stroke(40, 100, 70, 100, 100, 100, 140, 100)
             Stroke(90, 140, 95, 140)
             Click(90, 100, 3)
-            Assert.True(Shows(Function(s) Candidate(s, 0, "一", Brushes.Red)))
+            Assert.True(Shows(Function(s) FirstCandidate(s, "一")))
         Finally
             Close(p)
         End Try
