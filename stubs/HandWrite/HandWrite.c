@@ -77,8 +77,8 @@ int HandWrite_Library_Close(void)
    Returns 1 when the dictionary is loaded, -1 when it can't be read. */
 int HandWrite_Library_Open(const char *path)
 {
-    char *name = malloc(strlen(path) + sizeof(DIC_NAME) + 1), line[4096], *tok;
     size_t len = strlen(path);
+    char *name = malloc(len + sizeof(DIC_NAME) + 1), line[4096], *tok;
     POINT2 p[MAX_POINTS];
     int start[MAX_POINTS + 1], n, strokes;
     FILE *f;
