@@ -168,6 +168,9 @@ Public Class Form1
         ' Move events at an unchanged position add no point, so consecutive duplicate points are
         ' never stored.
         If pt.X = e.X And pt.Y = e.Y Then Exit Sub '移動していなければ終了
+        ' Once the buffer is full but for its last two places, moves add no point and draw no line;
+        ' MouseUp's pen-up point and the next MouseDown's start point still fit.
+        If pnt >= UBound(pstrk) - 1 Then Exit Sub
 
         'マウスカーソルに対応する直線を引く
         _Gobj1.DrawLine(pen, pt, New Point(e.X, e.Y))
@@ -208,7 +211,7 @@ Public Class Form1
 
 #Region "キャンバスの作成"
     Private Sub Cre_Gobj1_ClsPic1()
-        If Me.Disposing Then _Gobj1.Dispose()
+        If _Gobj1 IsNot Nothing Then _Gobj1.Dispose()
         Dim map As New Bitmap(PictureBox1.Width, PictureBox1.Height)
         PictureBox1.Image = map
         _Gobj1 = Graphics.FromImage(PictureBox1.Image)

@@ -137,6 +137,25 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub RecognisesAStrokeOfMorePointsThanTheFormHolds()
+        Dim p = Open()
+        Try
+            Click(168, 210)
+            ' 6000 mouse positions, one at a time so that none is merged, where the form holds 5001.
+            Dim moves As New System.Text.StringBuilder("mousemove --window " & Window & " 40 100 mousedown 1")
+            For i = 1 To 6000
+                moves.Append(" mousemove --window " & Window & " " & (40 + i Mod 100) & " " & (100 + i \ 100 Mod 2) & " sleep 0.001")
+            Next
+            Run("xdotool", moves.Append(" mouseup 1").ToString())
+            Click(90, 100, 3)
+            Assert.False(p.WaitForExit(1000))
+            Assert.True(Shows(Function(s) Not Plain(s, ResultBox, SystemColors.GradientActiveCaption)))
+        Finally
+            Close(p)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ClearEmptiesBothBoxes()
         Dim p = Open()
         Try
