@@ -94,7 +94,7 @@ namespace ConsoleApplication1
             // 手書きパターン認識の実行
             int num;    // 認識候補数
             // The stroke array holds 1000 slots but only the first tot entries are filled; tot
-            // must match the points set below.
+            // must match the points set above.
             num = HandWrite_Pattern_Recognition1(tot, pstrk);
             // With no candidate the program ends here, and the library is left open.
             if (num < 1) {

@@ -46,7 +46,7 @@ Module Module1
       Call MsgBox(MsgValue, vbInformation, "文字認識ライブラリのOPEN")
     End If
     '
-    ' 手書き文字認識ライブラリの実行  「ペン」で「日」を記入して「略しぃ・しい」を認識させる処理
+    ' 手書き文字認識ライブラリの実行  「ペン」で「一」を記入して認識させる処理
     TOT = 3     '座標点数
     L(0).PSTATUS = 1 : L(0).X = 0 : L(0).Y = 0      'ペンダウン中
     L(1).PSTATUS = 2 : L(1).X = 5 : L(1).Y = 0
